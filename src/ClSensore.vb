@@ -1,0 +1,24 @@
+''' <summary>
+''' Plain sensor data. Arrays declared with (2) hold three entries, indexes 0 to 2.
+''' </summary>
+Public Class ClSensore
+	Public Nome as String
+	Public Unita As String
+	Public Tipo As Integer
+	Public FsMin As Single
+	Public FsMax As Single
+	Public Soglie(2) As Single
+	Public Uscite(2) As Integer
+	Public FaultOut As Integer
+	Public Peso(2) As Integer
+	Public Zona As Integer
+	Public AbilFlag As Integer
+	Public Configurato As Boolean
+	Public NumIndicatore As Integer
+
+	Public Stato As Integer
+	Public Valore As Single
+       Public LastSample As Integer
+       Public LastPoll As Long
+	Public Allarmato As Integer
+End Class

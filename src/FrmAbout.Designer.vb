@@ -1,0 +1,125 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class FrmAbout
+    Inherits TCS.TCSForm2008
+
+    'Form esegue l'override del metodo Dispose per pulire l'elenco dei componenti.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Richiesto da Progettazione Windows Form
+    Private components As System.ComponentModel.IContainer
+
+    Friend WithEvents TableLayoutPanel As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents LogoPictureBox As System.Windows.Forms.PictureBox
+    Friend WithEvents LabelProductName As System.Windows.Forms.Label
+    Friend WithEvents LabelVersion As System.Windows.Forms.Label
+    Friend WithEvents LabelCompanyName As System.Windows.Forms.Label
+    Friend WithEvents TextBoxDescription As System.Windows.Forms.TextBox
+    Friend WithEvents OKButton As System.Windows.Forms.Button
+    Friend WithEvents LabelCopyright As System.Windows.Forms.Label
+
+    'NOTA: la procedura che segue è richiesta da Progettazione Windows Form
+    'Può essere modificata in Progettazione Windows Form.  
+    'Non modificarla mediante l'editor del codice.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FrmAbout))
+        Me.TableLayoutPanel = New System.Windows.Forms.TableLayoutPanel()
+        Me.LogoPictureBox = New System.Windows.Forms.PictureBox()
+        Me.LabelProductName = New System.Windows.Forms.Label()
+        Me.LabelVersion = New System.Windows.Forms.Label()
+        Me.LabelCopyright = New System.Windows.Forms.Label()
+        Me.LabelCompanyName = New System.Windows.Forms.Label()
+        Me.TextBoxDescription = New System.Windows.Forms.TextBox()
+        Me.OKButton = New System.Windows.Forms.Button()
+        Me.TableLayoutPanel.SuspendLayout()
+        CType(Me.LogoPictureBox, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'TableLayoutPanel
+        '
+        resources.ApplyResources(Me.TableLayoutPanel, "TableLayoutPanel")
+        Me.TableLayoutPanel.Controls.Add(Me.LogoPictureBox, 1, 0)
+        Me.TableLayoutPanel.Controls.Add(Me.LabelProductName, 0, 0)
+        Me.TableLayoutPanel.Controls.Add(Me.LabelVersion, 0, 1)
+        Me.TableLayoutPanel.Controls.Add(Me.LabelCopyright, 0, 2)
+        Me.TableLayoutPanel.Controls.Add(Me.LabelCompanyName, 0, 3)
+        Me.TableLayoutPanel.Controls.Add(Me.TextBoxDescription, 0, 5)
+        Me.TableLayoutPanel.Controls.Add(Me.OKButton, 1, 5)
+        Me.TableLayoutPanel.Name = "TableLayoutPanel"
+        '
+        'LogoPictureBox
+        '
+        resources.ApplyResources(Me.LogoPictureBox, "LogoPictureBox")
+        Me.LogoPictureBox.Image = Global.SW700NETClient.My.Resources.Resources.LOGO_2016_VELVIREX
+        Me.LogoPictureBox.Name = "LogoPictureBox"
+        Me.TableLayoutPanel.SetRowSpan(Me.LogoPictureBox, 5)
+        Me.LogoPictureBox.TabStop = False
+        '
+        'LabelProductName
+        '
+        resources.ApplyResources(Me.LabelProductName, "LabelProductName")
+        Me.LabelProductName.Name = "LabelProductName"
+        '
+        'LabelVersion
+        '
+        resources.ApplyResources(Me.LabelVersion, "LabelVersion")
+        Me.LabelVersion.Name = "LabelVersion"
+        '
+        'LabelCopyright
+        '
+        resources.ApplyResources(Me.LabelCopyright, "LabelCopyright")
+        Me.LabelCopyright.Name = "LabelCopyright"
+        '
+        'LabelCompanyName
+        '
+        resources.ApplyResources(Me.LabelCompanyName, "LabelCompanyName")
+        Me.LabelCompanyName.Name = "LabelCompanyName"
+        Me.TableLayoutPanel.SetRowSpan(Me.LabelCompanyName, 2)
+        '
+        'TextBoxDescription
+        '
+        Me.TextBoxDescription.BackColor = System.Drawing.Color.FromArgb(CType(CType(211, Byte), Integer), CType(CType(211, Byte), Integer), CType(CType(216, Byte), Integer))
+        resources.ApplyResources(Me.TextBoxDescription, "TextBoxDescription")
+        Me.TextBoxDescription.Name = "TextBoxDescription"
+        Me.TextBoxDescription.ReadOnly = True
+        Me.TextBoxDescription.TabStop = False
+        '
+        'OKButton
+        '
+        resources.ApplyResources(Me.OKButton, "OKButton")
+        Me.OKButton.BackColor = System.Drawing.SystemColors.Control
+        Me.OKButton.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.OKButton.Image = Global.SW700NETClient.My.Resources.Resources.accept
+        Me.OKButton.Name = "OKButton"
+        Me.OKButton.UseVisualStyleBackColor = True
+        '
+        'FrmAbout
+        '
+        resources.ApplyResources(Me, "$this")
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.BackColor = System.Drawing.Color.FromArgb(CType(CType(211, Byte), Integer), CType(CType(211, Byte), Integer), CType(CType(216, Byte), Integer))
+        Me.CancelButton = Me.OKButton
+        Me.Controls.Add(Me.TableLayoutPanel)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "FrmAbout"
+        Me.SaveSize = True
+        Me.ShowInTaskbar = False
+        Me.TableLayoutPanel.ResumeLayout(False)
+        Me.TableLayoutPanel.PerformLayout()
+        CType(Me.LogoPictureBox, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+
+    End Sub
+
+End Class
