@@ -21,4 +21,15 @@ Public Class ClSensore
        Public LastSample As Integer
        Public LastPoll As Long
 	Public Allarmato As Integer
+
+	' I tre stati che GetMultiValore segna come Allarmato
+	Public Enum StatoEnum
+		fault = S_FAULTUNDER
+		StateAlarm = S_ALARM
+		offScale = S_FAULTOVER
+	End Enum
+
+	Public Enum TipoEnum
+		Normale = 0
+	End Enum
 End Class

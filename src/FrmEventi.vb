@@ -205,7 +205,7 @@ Public Class FrmEventi
                 sSelectCriteria = sSelectCriteria.Substring(0, sSelectCriteria.Length - 4)
             End If
         End If
-        AVideoDaDataset("RptEventi.rpt", ResMan.GetString("REPORT_EVENTS"), "", PaperOrientation.Portrait, dset, aFormule)
+        Reports.AVideoDaDataset("RptEventi.rpt", ResMan.GetString("REPORT_EVENTS"), "", PaperOrientation.Portrait, dset, aFormule)
     End Sub
     Private Sub CmdChiudi_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CmdChiudi.Click
         Me.Close()

@@ -118,6 +118,7 @@ Public Class FrmMain
         End If
 
         LicenzaOK = True
+        TimerDelete.Start()
 
         Globale.GetTipiEvento()
         Globale.LoadConfig()
@@ -310,6 +311,8 @@ Public Class FrmMain
         Catch ex As Exception
             ClTrace.PutMessage("TimerDelete_Tick", ex.Message, ClTrace.LevelEnum.Errors)
         End Try
+
+        TimerDelete.Start()
 
     End Sub
 

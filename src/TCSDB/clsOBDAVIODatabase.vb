@@ -29,7 +29,7 @@ Public Class Connection
         'Variabili======================================================================
         If m_mtx Is Nothing Then m_mtx = New Mutex
         'Begin=========================================================================
-        m_factory = DbProviderFactories.GetFactory("System.Data.OleDb")
+        m_factory = DbProviderFactories.GetFactory(My.Settings.AccessProvider)
         m_db = m_factory.CreateConnection
         Try
             'Imposto la connectionstring per le comuni installazioni di access
