@@ -201,7 +201,7 @@ Public Class AGauge
     End Sub
 
     Private Shared Sub Scrivi(ByVal g As Graphics, ByVal l As AGaugeLabel, ByVal t As String, ByVal r As Rectangle, ByVal fondo As Color, ByVal al As StringAlignment)
-        Using b As New SolidBrush(fondo), tb As New SolidBrush(l.Color), sf As New StringFormat(StringFormatFlags.NoWrap)
+        Using b As New SolidBrush(fondo), tb As New SolidBrush(l.Color), sf As New StringFormat(StringFormatFlags.LineLimit)
             g.FillRectangle(b, r)
             If l.BorderStyle <> BorderStyle.None Then g.DrawRectangle(Pens.Black, r.X, r.Y, r.Width - 1, r.Height - 1)
             sf.Alignment = al
@@ -214,7 +214,7 @@ Public Class AGauge
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
         Dim g As Graphics = e.Graphics
         g.SmoothingMode = SmoothingMode.AntiAlias
-        Dim stato As Color = If(Disabilitato, Color.Silver, If(InAllarme, Color.Red, If(InManomissione, Color.Orange, Color.Empty)))
+        Dim stato As Color = If(Disabilitato, Color.DarkGray, If(InAllarme, Color.Red, If(InManomissione, Color.Orange, Color.Empty)))
         Dim W As Integer = ClientSize.Width, H As Integer = ClientSize.Height, hb As Integer = 0
         Dim cap As AGaugeLabel = Nothing, val As AGaugeLabel = Nothing
         For Each l As AGaugeLabel In GaugeLabels
@@ -223,12 +223,15 @@ Public Class AGauge
 
         If Sintetico Then
             'Una riga: didascalia a sinistra, valore e unita' a destra
+            Using b As New SolidBrush(If(stato.IsEmpty, Color.White, stato))
+                g.FillRectangle(b, ClientRectangle)
+            End Using
             Dim wv As Integer = 0
             If val IsNot Nothing Then
-                wv = CInt(g.MeasureString(val.Testo, val.Font).Width)
-                Scrivi(g, val, val.Testo, ClientRectangle, If(stato.IsEmpty, Color.White, stato), StringAlignment.Far)
+                wv = CInt(g.MeasureString(val.Testo, val.Font).Width) + 6
+                Scrivi(g, val, val.Testo, New Rectangle(W - wv, 0, wv - 2, H), Color.Transparent, StringAlignment.Far)
             End If
-            If cap IsNot Nothing Then Scrivi(g, cap, cap.Text, New Rectangle(0, 0, Math.Max(0, W - wv), H), Color.Transparent, StringAlignment.Near)
+            If cap IsNot Nothing Then Scrivi(g, cap, cap.Text, New Rectangle(0, 0, Math.Max(1, W - wv), H), Color.Transparent, StringAlignment.Near)
             g.DrawRectangle(Pens.Black, 0, 0, W - 1, H - 1)
             Return
         End If
