@@ -585,7 +585,7 @@ Public Class ClCentrale
     Private Function EventoValido(ByVal ev As ClEvento) As Boolean
         If ev.Tipo < 1 Then Return False
         If ev.Ore > 23 Then Return False
-        If ev.Ore < 1 Then Return False
+        If ev.Ore < 0 Then Return False
         If ev.Minuti > 59 Then Return False
         If ev.Giorno > 31 Then Return False
         If ev.Giorno < 1 Then Return False

@@ -120,17 +120,18 @@ Public Class FrmMain
         LicenzaOK = True
         TimerDelete.Start()
 
+        If My.Settings.Server Then
+            ' The e-mail thread runs only on the server. It starts before the panels are loaded,
+            ' because their workers wake it as soon as they store an event.
+            Globale.EMailEngine.StartThread(Globale.EmailCn)
+        End If
+
         Globale.GetTipiEvento()
         Globale.LoadConfig()
 
         ' MostraCentrali opens one window per key in Globale.Centrali, so it has to stay after the
         ' configuration loading calls.
         MostraCentrali()
-
-        If My.Settings.Server Then
-            ' The e-mail thread runs only on the server and starts after the panel windows exist.
-            Globale.EMailEngine.StartThread(Globale.EmailCn)
-        End If
 
         'centro la finestra
         Try
