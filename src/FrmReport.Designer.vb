@@ -38,6 +38,7 @@ Partial Class FrmReport
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(784, 561)
         Me.Controls.Add(Me.Viewer)
+        Me.KeyPreview = True
         Me.Name = "FrmReport"
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent

@@ -45,6 +45,11 @@ Public Class FrmReport
         End Try
     End Sub
 
+    Private Sub FrmReport_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+        ' The window has no Close button: Esc closes it, as it does the other dialogs.
+        If e.KeyCode = Keys.Escape Then Me.Close()
+    End Sub
+
     Private Sub FrmReport_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         If Rpt IsNot Nothing Then
             Rpt.Close()
