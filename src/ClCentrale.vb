@@ -143,6 +143,7 @@ Public Class ClCentrale
 
     Public Sub RunBackground()
         Me.Trd = New System.Threading.Thread(New System.Threading.ThreadStart(AddressOf Me.Background)) With {.Name = String.Format("CE700NET {0} {1}", ResMan.GetString("CONTROL_PANEL"), Me.NrCentrale), .CurrentUICulture = My.Application.UICulture}
+        Me.RunBG = Threading.ThreadState.Running
         Me.Trd.Start()
     End Sub
 
@@ -199,7 +200,6 @@ Public Class ClCentrale
     ''' it is not the real state of Trd.
     ''' </summary>
     Private Sub Background()
-        Me.RunBG = Threading.ThreadState.Running
         Do While Me.RunBG = Threading.ThreadState.Running Or Me.RunBG = Threading.ThreadState.SuspendRequested
 
             ' A suspend request is only picked up here, at the top of a cycle. A caller therefore
