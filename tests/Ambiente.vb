@@ -79,6 +79,19 @@ Friend Module Ambiente
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Waits up to secondi while the windows are served; True when cond holds.
+    ''' </summary>
+    Public Function Attendi(ByVal cond As Func(Of Boolean), ByVal secondi As Double) As Boolean
+        Dim fine As Date = Date.UtcNow.AddSeconds(secondi)
+        Do Until cond()
+            If Date.UtcNow > fine Then Return False
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Return True
+    End Function
+
     Public Function Campo(ByVal o As Object, ByVal nome As String) As Object
         Dim tipo As Type = o.GetType()
         Do

@@ -404,17 +404,6 @@ Public Class CentraleTest
         Return r.ToArray()
     End Function
 
-    ' Waits up to secondi while the windows are served; True when cond holds.
-    Private Function Attendi(ByVal cond As Func(Of Boolean), ByVal secondi As Double) As Boolean
-        Dim fine As Date = Date.UtcNow.AddSeconds(secondi)
-        Do Until cond()
-            If Date.UtcNow > fine Then Return False
-            Application.DoEvents()
-            Thread.Sleep(20)
-        Loop
-        Return True
-    End Function
-
     Private Function Righe(ByVal sql As String) As String()
         Dim res As New List(Of String)
         Using rs As New SW700NETClient.TCSDB.Recordset(Globale.MainCn, sql, False, True)

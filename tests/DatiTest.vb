@@ -12,10 +12,6 @@ Public Class DatiTest
         Impostazioni("Server") = False
         Try
             Rispondi(Sub() Globale.LoadConfig())
-            ' A stop asked before the worker has started would be lost.
-            Do Until Globale.Centrali(2).IsRunning()
-                Threading.Thread.Sleep(10)
-            Loop
             Globale.Centrali(2).Chiudi()
         Finally
             Impostazioni("Server") = True

@@ -40,15 +40,6 @@ Public Class EmailTest
         MainCn.Execute("INSERT INTO EMailConfig (NomeMittente, EmailMittente, SMTP, Autenticazione, NomeAccount, PasswordAccount) VALUES ('Impianto', 'allarmi@impianto.it', '127.0.0.1', 0, '', '')")
     End Sub
 
-    Private Function Aspetta(ByVal condizione As Func(Of Boolean)) As Boolean
-        Dim fine As Date = Date.Now.AddSeconds(15)
-        Do Until condizione() OrElse Date.Now > fine
-            Application.DoEvents()
-            Thread.Sleep(20)
-        Loop
-        Return condizione()
-    End Function
-
     <Fact>
     Public Sub ConfigSMTP_SalvaERileggeConControlli()
         NuovoDb()
@@ -162,13 +153,13 @@ Public Class EmailTest
             motore.StartThread(cn)
             Rispondi(Sub()
                          ' Sent and deleted; the empty queue puts the thread to sleep until WakeupThread.
-                         Assert.True(Aspetta(Function() posta.IsCompleted AndAlso CInt(Valore("SELECT COUNT(*) FROM InvioEMail")) = 0 AndAlso trd().ThreadState = ThreadState.WaitSleepJoin))
+                         Assert.True(Attendi(Function() posta.IsCompleted AndAlso CInt(Valore("SELECT COUNT(*) FROM InvioEMail")) = 0 AndAlso trd().ThreadState = ThreadState.WaitSleepJoin, 15))
                          Smtp.Stop()
                          MainCn.Execute("INSERT INTO InvioEMail (Utente, IndirizzoEMail, Soggetto, Messaggio, NrTentativi) VALUES ('Rossi', 'rossi@impianto.it', 'Centrale 2', 'Guasto', 3)")
                          ' No server now: the failure is shown from the thread, the try is counted, the
                          ' row stays, and the thread waits 30 s before the next try.
                          motore.WakeupThread()
-                         Assert.True(Aspetta(Function() Messaggi.Count > 0 AndAlso Campo(motore, "m_Stato").ToString() = "Wait" AndAlso trd().ThreadState = ThreadState.WaitSleepJoin))
+                         Assert.True(Attendi(Function() Messaggi.Count > 0 AndAlso Campo(motore, "m_Stato").ToString() = "Wait" AndAlso trd().ThreadState = ThreadState.WaitSleepJoin, 15))
                      End Sub, "OK")
             Assert.Contains("To: ""Rossi"" <rossi@impianto.it>", posta.Result)
             Assert.Contains("Subject: Centrale 2", posta.Result)
