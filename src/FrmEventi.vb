@@ -118,10 +118,11 @@ Public Class FrmEventi
             Using Rs As New Recordset(MainCn, strDG, False, True)
                 GrigliaEventi.DataSource = Rs.Ds.Tables(0)
             End Using
-            ' Column sizing runs only on the first fill, so later refreshes keep any widths the
-            ' user has changed. Column 1 takes the rest of the grid less 40 px. For example, an
-            ' 800 px grid gives 800 - (140 + 40) = 620.
-            If firstTime Then
+            ' Column sizing runs on the first fill and when the refresh regenerated the columns
+            ' (as Mono does), so later refreshes keep any widths the user has changed. Column 1
+            ' takes the rest of the grid less 40 px. For example, an 800 px grid gives
+            ' 800 - (140 + 40) = 620.
+            If firstTime OrElse GrigliaEventi.Columns(0).AutoSizeMode <> DataGridViewAutoSizeColumnMode.None Then
                 firstTime = False
                 For i As Integer = 0 To GrigliaEventi.ColumnCount - 1
                     GrigliaEventi.Columns(i).AutoSizeMode = DataGridViewAutoSizeColumnMode.None

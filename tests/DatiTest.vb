@@ -55,6 +55,7 @@ Public Class DatiTest
                          f.CmdAggiorna.PerformClick()
                          ' The dates are unchecked after the first query, so older events come back.
                          Assert.Equal("Allarme vecchio|Allarme CO", Testi(f.GrigliaEventi.DataSource, "Message"))
+                         Assert.Equal(140, f.GrigliaEventi.Columns(0).Width)
                          f.DataInizio.Value = Date.Today.AddDays(-4)
                          f.DataFine.Value = Date.Today.AddDays(-3)
                          f.DataInizio.Checked = True
