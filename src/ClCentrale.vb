@@ -806,7 +806,7 @@ Public Class ClCentrale
     ''' </summary>
     Private Sub UpdateCentrale()
         If Date.UtcNow < m_dataUpdateCentrale Then
-            If DateDiff(DateInterval.Second, m_dataUpdateCentrale, Date.UtcNow) >= 10 Then
+            If DateDiff(DateInterval.Second, Date.UtcNow, m_dataUpdateCentrale) >= 10 Then
                 m_dataUpdateCentrale = Date.UtcNow
             End If
             Return
@@ -845,7 +845,7 @@ Public Class ClCentrale
     ''' </summary>
     Private Sub UpdateStorico()
         If Date.UtcNow < m_dataUpdateStorico Then
-            If DateDiff(DateInterval.Second, m_dataUpdateStorico, Date.UtcNow) >= 60 Then
+            If DateDiff(DateInterval.Second, Date.UtcNow, m_dataUpdateStorico) >= 60 Then
                 m_dataUpdateStorico = Date.UtcNow
             End If
             Return
@@ -884,7 +884,7 @@ Public Class ClCentrale
     Private Function ReloadCentrale() As Boolean
 
         If Date.UtcNow < m_dataReloadCentrale Then
-            If DateDiff(DateInterval.Second, m_dataReloadCentrale, Date.UtcNow) >= 20 Then
+            If DateDiff(DateInterval.Second, Date.UtcNow, m_dataReloadCentrale) >= 20 Then
                 m_dataReloadCentrale = Date.UtcNow
             End If
             Return False

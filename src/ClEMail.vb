@@ -34,15 +34,16 @@ Public Class ClEMail
     End Sub
 
     ''' <summary>
-    ''' Sets the stop flag and interrupts any sleep, then loops until the thread has ended. It
-    ''' returns only after the worker has exited.
+    ''' Sets the stop flag, then interrupts any sleep until the thread has ended, so a worker that
+    ''' goes to sleep just after checking the flag is woken too. It returns only after the worker
+    ''' has exited.
     ''' </summary>
     Public Sub StopThread()
         If (m_Thread Is Nothing) Then Return
         If (m_Thread.IsAlive) Then
             m_Stop = True
-            WakeupThread()
             While m_Thread.IsAlive
+                WakeupThread()
             End While
         End If
     End Sub
@@ -132,21 +133,22 @@ Public Class ClEMail
                     r("NrTentativi") = r.FieldsInt("NrTentativi") + 1
                     r.Update()
 
-                    Dim client As SmtpClient = New SmtpClient(conf.SMTPName)
-                    If (conf.Autenticazione) Then
-                        client.Credentials = New System.Net.NetworkCredential(conf.NomeAcconunt, conf.PasswordAccount)
-                    End If
-                    Dim da_str As String
-                    Dim a_str As String
-                    da_str = conf.EmailMittente
-                    If (conf.NomeMittente <> "") Then
-                        da_str = conf.NomeMittente & " <" & da_str & ">"
-                    End If
-                    a_str = r.FieldsStr("IndirizzoEMAIL")
-                    If (r.FieldsStr("Utente") <> "") Then
-                        a_str = r.FieldsStr("Utente") & " <" & a_str & ">"
-                    End If
-                    client.Send(da_str, a_str, r.FieldsStr("Soggetto"), r.FieldsStr("Messaggio"))
+                    Using client As SmtpClient = New SmtpClient(conf.SMTPName)
+                        If (conf.Autenticazione) Then
+                            client.Credentials = New System.Net.NetworkCredential(conf.NomeAcconunt, conf.PasswordAccount)
+                        End If
+                        Dim da_str As String
+                        Dim a_str As String
+                        da_str = conf.EmailMittente
+                        If (conf.NomeMittente <> "") Then
+                            da_str = String.Format("""{0}"" <{1}>", conf.NomeMittente, da_str)
+                        End If
+                        a_str = r.FieldsStr("IndirizzoEMAIL")
+                        If (r.FieldsStr("Utente") <> "") Then
+                            a_str = String.Format("""{0}"" <{1}>", r.FieldsStr("Utente"), a_str)
+                        End If
+                        client.Send(da_str, a_str, r.FieldsStr("Soggetto"), r.FieldsStr("Messaggio"))
+                    End Using
                     ' The row is removed only after Send returns; a failed row remains with
                     ' its raised counter.
                     r.Delete()
@@ -165,7 +167,7 @@ Public Class ClEMail
 
     ''' <summary>
     ''' Sends synchronously on the caller's thread. Without a connection it returns silently;
-    ''' send errors go to ClTrace. Display names are quoted here, unlike in the queue sender.
+    ''' send errors go to ClTrace. Display names are quoted here, as in the queue sender.
     ''' </summary>
     Public Sub TestEMail(ByVal indirizzo_Dest As String, ByVal nome_Dest As String, ByVal soggetto As String, ByVal messaggio As String)
         If (m_Cn Is Nothing) Then Return
@@ -176,21 +178,22 @@ Public Class ClEMail
             Exit Sub
         End If
         Try
-            Dim client As SmtpClient = New SmtpClient(conf.SMTPName)
-            If (conf.Autenticazione) Then
-                client.Credentials = New System.Net.NetworkCredential(conf.NomeAcconunt, conf.PasswordAccount)
-            End If
-            Dim da_str As String
-            Dim a_str As String
-            da_str = conf.EmailMittente
-            If (conf.NomeMittente <> "") Then
-                da_str = String.Format("""{0}"" <{1}>", conf.NomeMittente, da_str)
-            End If
-            a_str = indirizzo_Dest
-            If (nome_Dest <> "") Then
-                a_str = String.Format("""{0}"" <{1}>", nome_Dest, indirizzo_Dest)
-            End If
-            client.Send(da_str, a_str, soggetto, messaggio)
+            Using client As SmtpClient = New SmtpClient(conf.SMTPName)
+                If (conf.Autenticazione) Then
+                    client.Credentials = New System.Net.NetworkCredential(conf.NomeAcconunt, conf.PasswordAccount)
+                End If
+                Dim da_str As String
+                Dim a_str As String
+                da_str = conf.EmailMittente
+                If (conf.NomeMittente <> "") Then
+                    da_str = String.Format("""{0}"" <{1}>", conf.NomeMittente, da_str)
+                End If
+                a_str = indirizzo_Dest
+                If (nome_Dest <> "") Then
+                    a_str = String.Format("""{0}"" <{1}>", nome_Dest, indirizzo_Dest)
+                End If
+                client.Send(da_str, a_str, soggetto, messaggio)
+            End Using
             MessageBox.Show(Globale.ResMan.GetString("EMAIL_SENT"), "Info", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
         Catch ex As ThreadInterruptedException
 

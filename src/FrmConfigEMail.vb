@@ -68,23 +68,24 @@ Public Class FrmConfigEMail
             TxtEmail.Text = ListaUser.SelectedItems(0).SubItems(1).Text
             ' Single quotes are doubled so that a name such as O'Neil stays inside the SQL string
             ' literal.
-            Dim rs As New TCSDB.Recordset(MainCn, String.Format("SELECT * FROM EventiAbilitati WHERE Utente = '{0}' ORDER BY TipoEvento", TxtNomeUtente.Text.Replace("'", "''")), False, True)
-            ' Clear every tick before applying the stored ones, otherwise ticks from the
-            ' previously selected user would remain.
-            AzzeraSelezioneEventi()
-            Do Until rs.EOF
-                For Each it As ListViewItem In ListaEventi.Items
-                    ' This matches the stored TipoEvento against the row text, for example "3" to
-                    ' "3", so it only finds a row if FieldsStr returns the plain number. Each type
-                    ' has one row, so the search stops at the first match.
-                    If it.Text = rs.FieldsStr("TipoEvento") Then
-                        it.Checked = True
-                        Exit For
-                    End If
-                Next
+            Using rs As New TCSDB.Recordset(MainCn, String.Format("SELECT * FROM EventiAbilitati WHERE Utente = '{0}' ORDER BY TipoEvento", TxtNomeUtente.Text.Replace("'", "''")), False, True)
+                ' Clear every tick before applying the stored ones, otherwise ticks from the
+                ' previously selected user would remain.
+                AzzeraSelezioneEventi()
+                Do Until rs.EOF
+                    For Each it As ListViewItem In ListaEventi.Items
+                        ' This matches the stored TipoEvento against the row text, for example "3" to
+                        ' "3", so it only finds a row if FieldsStr returns the plain number. Each type
+                        ' has one row, so the search stops at the first match.
+                        If it.Text = rs.FieldsStr("TipoEvento") Then
+                            it.Checked = True
+                            Exit For
+                        End If
+                    Next
 
-                rs.MoveNext()
-            Loop
+                    rs.MoveNext()
+                Loop
+            End Using
 
 
         Catch ex As Exception
@@ -171,27 +172,29 @@ Public Class FrmConfigEMail
     Private Function SalvaDatiUtente() As Boolean
 
         Try
-            Dim rs As New TCSDB.Recordset(MainCn, String.Format("SELECT * FROM EMail WHERE Utente = '{0}'", TxtNomeUtente.Text.Replace("'", "''").Trim()), True, True)
+            Using rs As New TCSDB.Recordset(MainCn, String.Format("SELECT * FROM EMail WHERE Utente = '{0}'", TxtNomeUtente.Text.Replace("'", "''").Trim()), True, True)
 
-            ' With no row for this name a new one is added, otherwise the existing row is updated.
-            If rs.EOF Then rs.AddNew()
+                ' With no row for this name a new one is added, otherwise the existing row is updated.
+                If rs.EOF Then rs.AddNew()
 
-            rs("Utente") = TxtNomeUtente.Text.Trim()
-            rs("EMail") = TxtEmail.Text.Trim()
-            rs.Update()
+                rs("Utente") = TxtNomeUtente.Text.Trim()
+                rs("EMail") = TxtEmail.Text.Trim()
+                rs.Update()
+            End Using
 
             ' The user's enabled events are rewritten from scratch. If nothing is ticked, the user
             ' is left with no events.
             MainCn.Execute(String.Format("DELETE FROM EventiAbilitati WHERE Utente = '{0}'", TxtNomeUtente.Text.Replace("'", "''").Trim()))
 
-            rs = New TCSDB.Recordset(MainCn, String.Format("SELECT * FROM EventiAbilitati WHERE Utente = '{0}'", TxtNomeUtente.Text.Replace("'", "''").Trim()), True, True)
+            Using rs As New TCSDB.Recordset(MainCn, String.Format("SELECT * FROM EventiAbilitati WHERE Utente = '{0}'", TxtNomeUtente.Text.Replace("'", "''").Trim()), True, True)
 
-            For Each it As ListViewItem In ListaEventi.CheckedItems
-                rs.AddNew()
-                rs("Utente") = TxtNomeUtente.Text.Trim()
-                rs("TipoEvento") = CLng(it.Text)
-                rs.Update()
-            Next
+                For Each it As ListViewItem In ListaEventi.CheckedItems
+                    rs.AddNew()
+                    rs("Utente") = TxtNomeUtente.Text.Trim()
+                    rs("TipoEvento") = CLng(it.Text)
+                    rs.Update()
+                Next
+            End Using
 
             Return True
 
@@ -229,7 +232,7 @@ Public Class FrmConfigEMail
 
             If ListaUser.SelectedItems.Count = 0 Then Exit Sub
 
-            If MessageBox.Show(String.Format(ResMan.GetString("EMAIL_DELETE"), ListaUser.SelectedItems(0).Text.Replace("'", "''")),
+            If MessageBox.Show(String.Format(ResMan.GetString("EMAIL_DELETE"), ListaUser.SelectedItems(0).Text),
                                              ResMan.GetString("QUESTION"), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.No Then
                 Exit Sub
             End If

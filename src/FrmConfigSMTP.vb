@@ -17,7 +17,7 @@ Public Class FrmConfigSMTP
                 TxtMittente.Text = rs.FieldsStr("NomeMittente")
                 TxtSmtp.Text = rs.FieldsStr("Smtp")
 
-                If rs.FieldsInt("Autenticazione") = 1 Then
+                If rs.FieldsInt("Autenticazione") <> 0 Then
                     ChkServer.Checked = True
 
                     TxtAccount.Text = rs.FieldsStr("NomeAccount")

@@ -48,12 +48,13 @@ Public Class FrmEventi
         End Try
     End Sub
     Private Sub CmbEvento_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles CmbEvento.SelectedIndexChanged
-        ' A tag below 0 means ALL. ALL resets the sensor choice to ALL and disables the sensor
-        ' combo. A specific type enables the sensor combo only if that type has a sensor.
+        ' A tag below 0 means ALL. ALL, or a type without a sensor, resets the sensor choice to
+        ' ALL and disables the sensor combo, so no hidden sensor filter is left.
         If CType(CmbEvento.SelectedItem, Elemento).IntTag >= 0 Then
             If TipiEvento(CType(CmbEvento.SelectedItem, Elemento).IntTag).Ha_Sensore Then
                 CmbSensore.Enabled = True
             Else
+                Elemento.SelectComboElement(CmbSensore, -1)
                 CmbSensore.Enabled = False
             End If
         Else
@@ -131,8 +132,8 @@ Public Class FrmEventi
                 GrigliaEventi.Columns(1).Width = GrigliaEventi.Width - (GrigliaEventi.Columns(0).Width + 40)
             End If
             Using Rs1 As New Recordset(MainCn, strDset, False, True)
-                ' The report dataset is rebuilt on every refresh. Printing uses the rows from the
-                ' last refresh, but the report headings are read from the controls at print time.
+                ' The report dataset is rebuilt on every refresh. Printing refreshes first, so the
+                ' rows and the headings both follow the controls at print time.
                 dset.Clear()
                 While Not Rs1.EOF
                     rowSet = dset.Tables(0).NewRow
@@ -162,6 +163,7 @@ Public Class FrmEventi
         Dim aFormule(7) As Formula
         Dim sSelectCriteria As String = ""
         Dim ResMan1 As System.Resources.ResourceManager
+        RiempiGriglia()
         ResMan1 = New System.Resources.ResourceManager(String.Format("{0}.RptEventi", My.Application.Info.Title), System.Reflection.Assembly.GetExecutingAssembly)
         'Tipo evento
         aFormule(0).Nome = "FTipoEventi"

@@ -324,12 +324,12 @@ Public Class FrmGrafico
           sf = fd.FileName
         End Using
 
-        Rs.ExportCSV(sf)
+        If Not Rs.ExportCSV(sf) Then ClTrace.PutMessage("BtnEsporta", sf, ClTrace.LevelEnum.Errors)
 
 
       End Using
     Catch ex As Exception
-      ' Export failures are only logged; the user sees no message.
+      ' Export failures are shown in ClTrace's error box.
       ClTrace.PutMessage("BtnEsporta", ex.Message, ClTrace.LevelEnum.Errors)
     End Try
 

@@ -161,7 +161,7 @@ Module Globale
                             path = IO.Path.Combine(path, "SW700NET")
                         End If
                     End If
-                    .InitialDirectory = IO.Path.GetDirectoryName(path)
+                    .InitialDirectory = If(File.Exists(path), IO.Path.GetDirectoryName(path), path)
 
                     If (.ShowDialog = DialogResult.OK) Then
                         If File.Exists(.FileName) Then

@@ -77,35 +77,36 @@ Public Class Reports
         Try
 
 
-            Dim myReportDocument As New ReportDocument()
-            myReportDocument.Load(Application.StartupPath & "\" & NomeReport)
-            myReportDocument.DataDefinition.RecordSelectionFormula = StrSelectionFormula
+            Using myReportDocument As New ReportDocument()
+                myReportDocument.Load(Application.StartupPath & "\" & NomeReport)
+                myReportDocument.DataDefinition.RecordSelectionFormula = StrSelectionFormula
 
-            'Set the new Database connection Information
-            Dim CrConnectionInfo As New ConnectionInfo()
-            CrConnectionInfo.DatabaseName = MainCn.Db.Database
-            CrConnectionInfo.Type = ConnectionInfoType.CRQE
-            CrConnectionInfo.IntegratedSecurity = False
+                'Set the new Database connection Information
+                Dim CrConnectionInfo As New ConnectionInfo()
+                CrConnectionInfo.DatabaseName = MainCn.Db.Database
+                CrConnectionInfo.Type = ConnectionInfoType.CRQE
+                CrConnectionInfo.IntegratedSecurity = False
 
-            ''Setup the logon to each of the tables in the report.
-            For Each table As Table In myReportDocument.Database.Tables
-                table.LogOnInfo.ConnectionInfo = CrConnectionInfo
-                table.ApplyLogOnInfo(table.LogOnInfo)
-            Next
-
-            ' Load the parameters
-            If Formulas IsNot Nothing Then
-                For i = 0 To UBound(Formulas)
-                    myReportDocument.DataDefinition.FormulaFields(Formulas(i).Nome).Text = Formulas(i).Valore
+                ''Setup the logon to each of the tables in the report.
+                For Each table As Table In myReportDocument.Database.Tables
+                    table.LogOnInfo.ConnectionInfo = CrConnectionInfo
+                    table.ApplyLogOnInfo(table.LogOnInfo)
                 Next
-            End If
 
-            'Total number of copies
-            myReportDocument.PrintOptions.PrinterName = Stampante
-            myReportDocument.PrintOptions.PaperOrientation = Orientamento
-            myReportDocument.PrintToPrinter(NrCopie, True, 0, 0)
-            myReportDocument.Close()
-            myReportDocument.Dispose()
+                ' Load the parameters
+                If Formulas IsNot Nothing Then
+                    For i = 0 To UBound(Formulas)
+                        myReportDocument.DataDefinition.FormulaFields(Formulas(i).Nome).Text = Formulas(i).Valore
+                    Next
+                End If
+
+                'Total number of copies
+                myReportDocument.PrintOptions.PrinterName = Stampante
+                myReportDocument.PrintOptions.PaperOrientation = Orientamento
+                myReportDocument.PrintToPrinter(NrCopie, True, 0, 0)
+                myReportDocument.Close()
+                myReportDocument.Dispose()
+            End Using
 
             Return True
 

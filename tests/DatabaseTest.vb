@@ -15,10 +15,14 @@ Public Class DatabaseTest
             Assert.Equal(3, rs.FieldsInt("NumeroCentrale"))
             rs.MoveNext()
             Assert.Equal({-1, True, False}, {rs.Position, rs.EOF, rs.BOF})
+            rs.MovePrevious()
+            Assert.Equal(3, rs.FieldsInt("NumeroCentrale"))
             rs.MoveLast()
             rs.MovePrevious()
             rs.MovePrevious()
             Assert.Equal(1, rs.FieldsInt("NumeroCentrale"))
+            rs.MovePrevious()
+            Assert.Equal({-1, False, True}, {rs.Position, rs.EOF, rs.BOF})
             rs.MovePrevious()
             Assert.Equal({-1, False, True}, {rs.Position, rs.EOF, rs.BOF})
 
@@ -63,6 +67,39 @@ Public Class DatabaseTest
                      End Using
                  End Sub)
         Assert.Empty(Messaggi)
+        ' A row already deleted by someone else: the failure is shown and thrown, and the row stays readable.
+        Globale.MainCn.Execute("INSERT INTO EMail (Utente, EMail) VALUES ('Rossi', 'rossi@impianto.it')")
+        Rispondi(Sub()
+                     Using rs As New Recordset(Globale.MainCn, "SELECT * FROM EMail", True, False)
+                         Globale.MainCn.Execute("DELETE FROM EMail")
+                         Assert.ThrowsAny(Of Exception)(Sub() rs.Delete())
+                         Assert.Equal("Rossi", rs.FieldsStr("Utente"))
+                     End Using
+                 End Sub, "OK")
+        Assert.Single(Messaggi)
+    End Sub
+
+    <Fact>
+    Public Sub Recordset_BindSullaRigaCorrente()
+        NuovoDb()
+        Globale.MainCn.Execute("INSERT INTO Eventi (NumeroCentrale, Data, Testo) VALUES (1, #1/1/2026 0:0:0#, 'primo')")
+        Globale.MainCn.Execute("INSERT INTO Eventi (NumeroCentrale, Data, Testo) VALUES (1, #2/2/2026 0:0:0#, 'secondo')")
+        Using rs As New Recordset(Globale.MainCn, "SELECT * FROM Eventi ORDER BY Id", True), frm As New Form(), txt As New TextBox With {.Name = "TxtTesto"}, dt As New DateTimePicker()
+            frm.Controls.AddRange({txt, dt})
+            frm.Show()
+            rs.MoveNext()
+            rs.Bind(txt, "Testo")
+            rs.Bind(dt, "Data", Date.Today)
+            Assert.Equal({"secondo", "02/02/2026"}, {txt.Text, dt.Value.ToString("dd/MM/yyyy")})
+            txt.Text = "cambiato"
+            dt.Value = New Date(2026, 3, 3)
+            txt.DataBindings(0).WriteValue()
+            dt.DataBindings(0).WriteValue()
+            rs.Update()
+        End Using
+        Assert.Equal("primo", Valore("SELECT Testo FROM Eventi WHERE Id = 1"))
+        Assert.Equal("cambiato", Valore("SELECT Testo FROM Eventi WHERE Id = 2"))
+        Assert.Equal(New Date(2026, 3, 3), CDate(Valore("SELECT Data FROM Eventi WHERE Id = 2")))
     End Sub
 
     <Fact>

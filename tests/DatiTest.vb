@@ -56,6 +56,12 @@ Public Class DatiTest
                          ' The dates are unchecked after the first query, so older events come back.
                          Assert.Equal("Allarme vecchio|Allarme CO", Testi(f.GrigliaEventi.DataSource, "Message"))
                          Assert.Equal(140, f.GrigliaEventi.Columns(0).Width)
+                         ' A type without a sensor drops the sensor filter.
+                         Elemento.SelectComboElement(f.CmbEvento, E_AVVIO)
+                         f.CmdAggiorna.PerformClick()
+                         Assert.Equal("Avvio", Testi(f.GrigliaEventi.DataSource, "Message"))
+                         Elemento.SelectComboElement(f.CmbEvento, E_ALARM)
+                         Elemento.SelectComboElement(f.CmbSensore, 2)
                          f.DataInizio.Value = Date.Today.AddDays(-4)
                          f.DataFine.Value = Date.Today.AddDays(-3)
                          f.DataInizio.Checked = True
@@ -152,15 +158,21 @@ Public Class DatiTest
                          f.BtnGiornoPiu.PerformClick()
                          f.BtnGiornoPiu.PerformClick()
                          Assert.Equal({Date.Today, Date.Today}, {f.DTInizio.Value.Date, f.DTFine.Value.Date})
+                         ' A file that cannot be written is reported.
+                         f.BtnEsporta.PerformClick()
+                         Assert.Equal(2, Messaggi.Count)
+                         Assert.Contains("BtnEsporta: " & csv, Messaggi(1))
+                         Directory.Delete(csv)
                          f.BtnEsporta.PerformClick()
                      End Sub, "OK",
                      Sub(d)
                          Dim dlg As Object = Campo(d, "owner")
                          CType(Campo(dlg, "fileNameComboBox"), ComboBox).Text = csv
                          CType(Campo(dlg, "openSaveButton"), Button).PerformClick()
+                         If Messaggi.Count = 1 Then Directory.CreateDirectory(csv)
                      End Sub)
         End Using
-        Assert.Equal(1, Messaggi.Count)
+        Assert.Equal(2, Messaggi.Count)
         Assert.Equal({"""DataOra"";""NumeroCentrale"";""NomeCentrale"";""NumeroSensore"";""NomeSensore"";""Valore"";",
                       oggi.AddHours(1).ToString() & ";2;""Reparto"";3;""CO"";-5;",
                       oggi.ToString() & ";2;""Reparto"";3;""CO"";20;"}, File.ReadAllLines(csv))

@@ -167,6 +167,8 @@ Public Class Recordset
 			Return
 		End If
 
+		' Past the last row (EOF) the step goes back to the last row; at BOF it stays there.
+		If m_position = -1 Then m_position = If(m_eof, RecordCount, 0)
 		If m_position <> 0 Then
 			'il valore minimo e' 0
 			m_position -= 1
@@ -415,7 +417,8 @@ Public Class Recordset
 
 			m_ds.Tables(0).Rows(m_position).Delete()
 			' After a successful update the deleted row leaves Rows, so the same position now
-			' holds the next row. Errors are shown but not rethrown.
+			' holds the next row. On an error the row is restored, and the error is shown and
+			' rethrown.
 			m_da.Update(m_ds, "Tabella")
 			'dopo delete
 			If RecordCount = 0 Then
@@ -435,7 +438,9 @@ Public Class Recordset
 				End If
 			End If
 		Catch ee As Exception
+			m_ds.Tables(0).Rows(m_position).RejectChanges()
 			MessageBox.Show(ee.Message, "Delete", MessageBoxButtons.OK, MessageBoxIcon.Error)
+			Throw ee
 		Finally
 			m_mtx.ReleaseMutex()
 		End Try
@@ -516,35 +521,36 @@ Public Class Recordset
 	Public Function ExportCSV(ByVal filename As String) As Boolean
 		Try
 
-			Dim sw As New StreamWriter(filename)
-			For Each col As DataColumn In Ds.Tables(0).Columns
-				' Every header and value ends with ";", including the last in a row. Only strings
-				' are quoted.
-				sw.Write("""" & col.ColumnName & """")
-				sw.Write(";")
-
-			Next
-
-			sw.WriteLine()
-
-			For i As Integer = 0 To RecordCount - 1
-
-				Dim val() As Object = Ds.Tables(0).Rows(i).ItemArray
-				For Each dato As Object In val
-					If TypeOf dato Is String Then
-						sw.Write("""" & dato.ToString() & """")
-					Else
-						' ToString uses the current culture, so number and date formats follow the
-						' machine settings.
-						sw.Write(dato.ToString())
-					End If
+			Using sw As New StreamWriter(filename)
+				For Each col As DataColumn In Ds.Tables(0).Columns
+					' Every header and value ends with ";", including the last in a row. Only strings
+					' are quoted, with their own quotes doubled.
+					sw.Write("""" & col.ColumnName & """")
 					sw.Write(";")
+
 				Next
+
 				sw.WriteLine()
 
-			Next
-			sw.Close()
-			sw.Dispose()
+				For i As Integer = 0 To RecordCount - 1
+
+					Dim val() As Object = Ds.Tables(0).Rows(i).ItemArray
+					For Each dato As Object In val
+						If TypeOf dato Is String Then
+							sw.Write("""" & dato.ToString().Replace("""", """""") & """")
+						Else
+							' ToString uses the current culture, so number and date formats follow the
+							' machine settings.
+							sw.Write(dato.ToString())
+						End If
+						sw.Write(";")
+					Next
+					sw.WriteLine()
+
+				Next
+				sw.Close()
+				sw.Dispose()
+			End Using
 		Catch ex As Exception
 			Trace.WriteLine("ExportCSV: " & filename & ": " & ex.Message)
 			Return False
@@ -595,7 +601,8 @@ Public Class Recordset
 			Me(fieldname) = ""
 		End If
 		AddHandler txt.Validating, AddressOf TextBox_Validating
-		txt.DataBindings.Add(New Binding("Text", Ds.Tables(0), fieldname))
+		' Bound to the current row, not to the form's position in the table.
+		txt.DataBindings.Add(New Binding("Text", Ds.Tables(0).DefaultView(m_position), fieldname))
 
 		txt.MaxLength = Ds.Tables(1).Columns(fieldname).MaxLength
 
@@ -612,7 +619,7 @@ Public Class Recordset
 			Me(fieldname) = defval
 		End If
 
-		dt.DataBindings.Add(New Binding("Value", Ds.Tables(0), fieldname))
+		dt.DataBindings.Add(New Binding("Value", Ds.Tables(0).DefaultView(m_position), fieldname))
 	End Sub
 
 #Region "IDisposable Support"

@@ -29,6 +29,8 @@ Public Class Connection
         'Variabili======================================================================
         If m_mtx Is Nothing Then m_mtx = New Mutex
         'Begin=========================================================================
+        ' A connection left open by an earlier Open is closed first.
+        CloseDatabase()
         m_factory = DbProviderFactories.GetFactory(My.Settings.AccessProvider)
         m_db = m_factory.CreateConnection
         Try
@@ -52,11 +54,18 @@ Public Class Connection
         'Variabili======================================================================
         If m_mtx Is Nothing Then m_mtx = New Mutex
         'Begin=========================================================================
+        CloseDatabase()
         m_factory = DbProviderFactories.GetFactory("System.Data.OleDb")
         m_db = m_factory.CreateConnection
         Try
             ' The database name goes in Data Source and the server in Location.
             m_db.ConnectionString = String.Format("Provider=PervasiveOLEDB;Data Source={0};Location={1}", DataBase, Server)
+            If Utente <> "" Then
+                m_db.ConnectionString &= String.Format(";User ID={0}", Utente)
+            End If
+            If (Password <> "") Then
+                m_db.ConnectionString &= String.Format(";Password={0}", Password)
+            End If
             m_db.Open()
         Catch ex As Exception
             MessageBox.Show(ex.Message)
@@ -69,6 +78,7 @@ Public Class Connection
         'Variabili======================================================================
         If m_mtx Is Nothing Then m_mtx = New Mutex
         'Begin=========================================================================
+        CloseDatabase()
         m_factory = DbProviderFactories.GetFactory("System.Data.Odbc")
         m_db = m_factory.CreateConnection
         Try
@@ -91,6 +101,7 @@ Public Class Connection
         'Variabili======================================================================
         If m_mtx Is Nothing Then m_mtx = New Mutex
         'Begin=========================================================================
+        CloseDatabase()
         m_factory = DbProviderFactories.GetFactory("System.Data.SqlClient")
         m_db = m_factory.CreateConnection
         Try
