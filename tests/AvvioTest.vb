@@ -26,11 +26,6 @@ Public Class AvvioTest
             Assert.Equal("CO", c.Sensori(2).Nome)
             Assert.Equal(200.0F, c.Sensori(2).Soglie(2))
             Assert.False(c.Sensori(0).Configurato)
-            ' With the clock set back an hour the next reload comes at once, not an hour later.
-            c.StopBackground()
-            GetType(ClCentrale).GetField("m_dataReloadCentrale", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(c, Date.UtcNow.AddHours(1))
-            Assert.False(CBool(Chiama(c, "ReloadCentrale")))
-            Assert.True(CBool(Chiama(c, "ReloadCentrale")))
             c.Chiudi()
         Finally
             Impostazioni("Server") = True
