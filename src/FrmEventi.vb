@@ -163,8 +163,8 @@ Public Class FrmEventi
         Dim aFormule(7) As Formula
         Dim sSelectCriteria As String = ""
         Dim ResMan1 As System.Resources.ResourceManager
-        RiempiGriglia()
         ResMan1 = New System.Resources.ResourceManager(String.Format("{0}.RptEventi", My.Application.Info.Title), System.Reflection.Assembly.GetExecutingAssembly)
+        RiempiGriglia()
         'Tipo evento
         aFormule(0).Nome = "FTipoEventi"
         aFormule(0).Valore = String.Format("'{0}{1}'", ResMan1.GetString("FTipoEventi"), ResMan1.GetString("Tutti"))

@@ -105,7 +105,6 @@ Public Class Reports
                 myReportDocument.PrintOptions.PaperOrientation = Orientamento
                 myReportDocument.PrintToPrinter(NrCopie, True, 0, 0)
                 myReportDocument.Close()
-                myReportDocument.Dispose()
             End Using
 
             Return True

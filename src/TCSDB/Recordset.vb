@@ -549,7 +549,6 @@ Public Class Recordset
 
 				Next
 				sw.Close()
-				sw.Dispose()
 			End Using
 		Catch ex As Exception
 			Trace.WriteLine("ExportCSV: " & filename & ": " & ex.Message)
