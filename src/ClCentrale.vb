@@ -285,7 +285,7 @@ Public Class ClCentrale
         Dim s As Integer = 0
         firstPolled = -1
 
-        If Me.lastPolled >= 200 Then
+        If Me.lastPolled >= MAX_SENSORI Then
             Me.lastPolled = 0
         End If
 
@@ -451,7 +451,7 @@ Public Class ClCentrale
                     ' sensor that stays in such a state does not set it again.
                     If oldStato <> .Stato Then
                         Select Case .Stato
-                            Case 0, 5, 7
+                            Case S_FAULTUNDER, S_ALARM, S_FAULTOVER
                                 .Allarmato = 1
                         End Select
                     End If
@@ -464,7 +464,7 @@ Public Class ClCentrale
                     .Valore = .LastSample
                     ' Linear scale: raw 163.68 gives FsMin and 818.4 (163.68 + 654.72) gives
                     ' FsMax. With FsMin 0 and FsMax 100, raw 491 gives about 50.
-                    .Valore = ((.Valore - 163.68F) * (.FsMax - .FsMin)) / 654.72F + .FsMin
+                    .Valore = ((.Valore - QUATTROmAF) * (.FsMax - .FsMin)) / 654.72F + .FsMin
                 End With
             Next
 
@@ -480,7 +480,7 @@ Public Class ClCentrale
     Private Function GetMultiEvento(ByVal ev As ClEvento()) As Boolean
         Try
             ' The cursor runs 0, 10, ... 990 and then wraps to 0.
-            If (Me.lastEvento < 0) Or (Me.lastEvento >= 999) Then
+            If (Me.lastEvento < 0) Or (Me.lastEvento >= MAX_EVENTI) Then
                 Me.lastEvento = 0
             End If
             ' Asks for ten records starting at lastEvento, sent as low byte then high byte. For
@@ -593,7 +593,7 @@ Public Class ClCentrale
         If ev.Mese < 1 Then Return False
         If ev.Anno > 99 Then Return False
         If ev.Numero < 0 Then Return False
-        If ev.Numero >= 200 Then Return False
+        If ev.Numero >= MAX_SENSORI Then Return False
         Return True
     End Function
 
@@ -603,37 +603,37 @@ Public Class ClCentrale
     ''' </summary>
     Private Function TipoEvento2Str(ByVal ev As ClEvento) As String
         Select Case ev.Tipo
-            Case 1
+            Case E_ALARM
                 Return String.Format("ALARM sensor ({0}) {1} Value {2:0.00} {3}", ev.Numero + 1, Sensori(ev.Numero).Nome, ev.Valore, Sensori(ev.Numero).Unita)
-            Case 2
+            Case E_NORMAL
                 Return String.Format("NORMALIZATION sensor ({0}) {1}", ev.Numero + 1, Sensori(ev.Numero).Nome)
-            Case 3
+            Case E_TACIT
                 Return "ALARM RESET"
-            Case 4
+            Case E_ABIL
                 Return String.Format("ENABLING sensor ({0}) {1}", ev.Numero + 1, Sensori(ev.Numero).Nome)
-            Case 5
+            Case E_DISAB
                 Return String.Format("DISABLING sensor ({0}) {1}", ev.Numero + 1, Sensori(ev.Numero).Nome)
-            Case 6
+            Case E_FAULTOVER
                 Return String.Format("FAULT OVER sensor ({0}) {1}", ev.Numero + 1, Sensori(ev.Numero).Nome)
-            Case 7
+            Case E_FAULTUNDER
                 Return String.Format("FAULT UNDER sensor ({0}) {1}", ev.Numero + 1, Sensori(ev.Numero).Nome)
-            Case 8
+            Case E_PREALL1
                 Return String.Format("PRE ALARM1 sensor ({0}) {1} Value {2:0.00} {3}", ev.Numero + 1, Sensori(ev.Numero).Nome, ev.Valore, Sensori(ev.Numero).Unita)
-            Case 9
+            Case E_PREALL2
                 Return String.Format("PRE ALARM2 sensor ({0}) {1} Value {2:0.00} {3}", ev.Numero + 1, Sensori(ev.Numero).Nome, ev.Valore, Sensori(ev.Numero).Unita)
-            Case 10
+            Case E_AVVIO
                 Return "Control panel POWER ON"
-            Case 11
+            Case E_NORETE
                 Return "NO MAINS"
-            Case 12
+            Case E_OKRETE
                 Return "MAINS RETURN"
-            Case 13
+            Case E_OVERFLOW
                 Return String.Format("OVERFLOW sensor ({0}) {1}", ev.Numero + 1, Sensori(ev.Numero).Nome)
-            Case 14
+            Case E_UNDERFLOW
                 Return (String.Format("UNDERFLOW sensor ({0}) {1}", ev.Numero + 1, Sensori(ev.Numero).Nome))
-            Case 15
+            Case E_SABIL
                 Return (String.Format("ENABLING board ({0})", ev.Numero + 1))
-            Case 16
+            Case E_SDISAB
                 Return (String.Format("DISABLING board ({0})", ev.Numero + 1))
             Case Else
                 Return ""
@@ -646,7 +646,7 @@ Public Class ClCentrale
     ''' </summary>
     Private Sub ComunicazioneFallita()
         Me.NumTimeout += 1
-        If Me.NumTimeout >= 15 Then
+        If Me.NumTimeout >= MAX_TIMEOUT Then
             Me.NumTimeout = 0
             Me.Online = False
         End If
@@ -923,7 +923,7 @@ Public Class ClCentrale
                 Loop
             End Using
 
-            lastPolled = 200
+            lastPolled = MAX_SENSORI
 
         Catch ex As Exception
             ClTrace.PutMessage("ReloadCentrale", ex.Message, ClTrace.LevelEnum.Errors)

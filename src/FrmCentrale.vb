@@ -21,7 +21,7 @@ Public Class FrmCentrale
         CreaIndicatori()
         ' The first refresh runs before the handler is attached and uses 200 as the last index, so
         ' the alarm block runs and the alarm and fault counts are filled in at once.
-        AggiornaCentraleMethod(0, 200)
+        AggiornaCentraleMethod(0, MAX_SENSORI)
         ' The delegate must exist before AddHandler below, otherwise the first event would Invoke
         ' with Nothing.
         myDelegate = New AggiornaCentrale(AddressOf AggiornaCentraleMethod)
@@ -93,7 +93,7 @@ Public Class FrmCentrale
             Next
 
             ' gestione Allarmi 
-            If ultimoSensoreLetto >= 200 Then
+            If ultimoSensoreLetto >= MAX_SENSORI Then
                 For i As Integer = 0 To 199
                     If Centrali(Me.NCen).Sensori(i).Allarmato <> 0 Then
                         Me.MostraFinestra()

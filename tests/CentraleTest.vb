@@ -364,7 +364,7 @@ Public Class CentraleTest
                                     Dim inp As Stream = p.StandardOutput.BaseStream, outp As Stream = p.StandardInput.BaseStream
                                     Do
                                         Do
-                                        Loop Until CByte(inp.ReadByte()) = &HFF
+                                        Loop Until CByte(inp.ReadByte()) = CE700Proto.STX
                                         inp.ReadByte()
                                         Dim dati(CByte(inp.ReadByte()) - 1) As Byte
                                         For i As Integer = 0 To dati.Length - 1
@@ -394,7 +394,7 @@ Public Class CentraleTest
 
     ' A reply: STX, destination 0, length, data, XOR of length and data (spoiled on request).
     Private Function Pacchetto(ByVal dati As IEnumerable(Of Byte), Optional ByVal guasto As Boolean = False) As Byte()
-        Dim r As New List(Of Byte) From {&HFF, 0, CByte(dati.Count())}
+        Dim r As New List(Of Byte) From {CE700Proto.STX, 0, CByte(dati.Count())}
         r.AddRange(dati)
         Dim cs As Byte = 0
         For i As Integer = 1 To r.Count - 1
