@@ -344,7 +344,7 @@ Public Class ClCentrale
     Private Function GetSensore(ByVal n As Integer) As Boolean
         Dim Messaggio As String = ""
         Try
-            Dim risp As Integer, tent As Integer, res As Integer
+            Dim codoff As Integer, tent As Integer, res As Integer
             For tent = 1 To 3
                 Messaggio = "S" + Chr(n)
                 res = Me.Proto.Selecting(1, Messaggio, Len(Messaggio), 150)
@@ -367,26 +367,26 @@ Public Class ClCentrale
                 StripPadding(.Nome)
                 StripPadding(.Unita)
 
-                risp = 15
-                Dim b As Integer = GetByte(Messaggio, risp)
+                codoff = 15
+                Dim b As Integer = GetByte(Messaggio, codoff)
                 ' The type is in bits 0-2 and the enable flag in bit 3.
                 .Tipo = b And 7
                 .AbilFlag = (b And 8) \ 8
                 ' Next come FsMin, FsMax and three thresholds as 4-byte Singles. Eight single
                 ' bytes follow: three outputs, the fault output, three weights and the zone.
-                .FsMin = GetSingle(Messaggio, risp)
-                .FsMax = GetSingle(Messaggio, risp)
-                .Soglie(0) = GetSingle(Messaggio, risp)
-                .Soglie(1) = GetSingle(Messaggio, risp)
-                .Soglie(2) = GetSingle(Messaggio, risp)
-                .Uscite(0) = GetByte(Messaggio, risp)
-                .Uscite(1) = GetByte(Messaggio, risp)
-                .Uscite(2) = GetByte(Messaggio, risp)
-                .FaultOut = GetByte(Messaggio, risp)
-                .Peso(0) = GetByte(Messaggio, risp)
-                .Peso(1) = GetByte(Messaggio, risp)
-                .Peso(2) = GetByte(Messaggio, risp)
-                .Zona = GetByte(Messaggio, risp)
+                .FsMin = GetSingle(Messaggio, codoff)
+                .FsMax = GetSingle(Messaggio, codoff)
+                .Soglie(0) = GetSingle(Messaggio, codoff)
+                .Soglie(1) = GetSingle(Messaggio, codoff)
+                .Soglie(2) = GetSingle(Messaggio, codoff)
+                .Uscite(0) = GetByte(Messaggio, codoff)
+                .Uscite(1) = GetByte(Messaggio, codoff)
+                .Uscite(2) = GetByte(Messaggio, codoff)
+                .FaultOut = GetByte(Messaggio, codoff)
+                .Peso(0) = GetByte(Messaggio, codoff)
+                .Peso(1) = GetByte(Messaggio, codoff)
+                .Peso(2) = GetByte(Messaggio, codoff)
+                .Zona = GetByte(Messaggio, codoff)
 
             End With
             Return True
@@ -661,9 +661,9 @@ Public Class ClCentrale
     ''' Queues one InvioEMail row, with NrTentativi 0, for each recipient enabled for this event
     ''' type. The mail thread is woken only when rows were added.
     ''' </summary>
-    Private Sub ScriviTabellaInvioEMail(ByVal Soggetto As String, ByVal Messaggio As String, ByVal Sensore As Integer)
+    Private Sub ScriviTabellaInvioEMail(ByVal Soggetto As String, ByVal Messaggio As String, ByVal TipoEvento As Integer)
         Try
-            Dim Sql As String = String.Format("SELECT EMail.EMail,EMail.Utente FROM EMail, EventiAbilitati WHERE EMail.Utente = EventiAbilitati.Utente AND EventiAbilitati.TipoEvento = {0}", Sensore)
+            Dim Sql As String = String.Format("SELECT EMail.EMail,EMail.Utente FROM EMail, EventiAbilitati WHERE EMail.Utente = EventiAbilitati.Utente AND EventiAbilitati.TipoEvento = {0}", TipoEvento)
 
             Using rs As TCSDB.Recordset = New TCSDB.Recordset(Me.Cn, Sql, False, True)
 

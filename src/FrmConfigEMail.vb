@@ -149,8 +149,8 @@ Public Class FrmConfigEMail
 
             ' A name already in the list means the save will overwrite that user, so ask first.
             ' Answering No cancels the save. The comparison uses the trimmed name and is exact.
-            For Each lista As ListViewItem In ListaUser.Items
-                If lista.Text = TxtNomeUtente.Text.Trim() Then
+            For Each it As ListViewItem In ListaUser.Items
+                If it.Text = TxtNomeUtente.Text.Trim() Then
                     If MessageBox.Show(String.Format(ResMan.GetString("EMAIL_UPDATE"), TxtNomeUtente.Text), ResMan.GetString("QUESTION"), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                         Exit For
                     Else
@@ -212,10 +212,10 @@ Public Class FrmConfigEMail
         EstraiDatiUtenti()
 
         Try
-            For Each lista As ListViewItem In ListaUser.Items
-                If lista.Text = TxtNomeUtente.Text.Trim() Then
-                    lista.Selected = True
-                    lista.EnsureVisible()
+            For Each it As ListViewItem In ListaUser.Items
+                If it.Text = TxtNomeUtente.Text.Trim() Then
+                    it.Selected = True
+                    it.EnsureVisible()
                     Exit For
                 End If
             Next
