@@ -21,7 +21,7 @@ Public Class CE700Proto
         SendBuf(0) = STX
         SendBuf(1) = dest
         SendBuf(2) = CByte(sz)
-        Dim cs As Byte = CByte(SendBuf(1) Xor SendBuf(2))
+        Dim cs As Byte = SendBuf(1) Xor SendBuf(2)
         Dim st As Integer = 3
         For i As Integer = 0 To sz - 1
             SendBuf(st) = CByte(Asc(msg.Chars(i)))
@@ -34,8 +34,7 @@ Public Class CE700Proto
     End Sub
 
     Private Sub SendACKorNAK(ByVal dest As Byte, ByVal Tipo As Byte)
-        Dim msg As String = Chr(Tipo)
-        SendPacket(dest, msg, 1)
+        SendPacket(dest, Chr(Tipo), 1)
     End Sub
 
     Private Function WaitForPacket(ByRef dest As Byte, ByRef buf As String, ByRef sz As Integer) As Integer
@@ -74,7 +73,7 @@ Public Class CE700Proto
         If Porta Is Nothing Then Return -1
         If Not Porta.IsOpen Then Return -1
         dest = 1
-        Dim d As Integer = dest, i As String = buf.Chars(0)
+        Dim i As String = buf.Chars(0)
         SendPacket(dest, buf, sz)
         sz = maxlen
         Dim e As Integer = WaitForPacket(dest, buf, maxlen)

@@ -674,7 +674,7 @@ Public Class ClCentrale
                 Sql = "SELECT  * FROM InvioEMail WHERE 0=1"
 
                 ' WHERE 0=1 opens an empty updatable recordset that is used only to add rows.
-                Using rs1 As TCSDB.Recordset = New TCSDB.Recordset(Me.Cn, "SELECT  * FROM InvioEMail WHERE 0=1", True, True)
+                Using rs1 As TCSDB.Recordset = New TCSDB.Recordset(Me.Cn, Sql, True, True)
 
                     Do Until rs.EOF
                         rs1.AddNew()

@@ -146,7 +146,6 @@ Public Class FrmGrafico
 
     Dim SQLQuery As String
     Dim Ps As PointPairList
-    Dim Dt As Date
     Dim Xd As XDate
     Dim Curva As LineItem
 

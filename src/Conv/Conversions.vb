@@ -29,7 +29,7 @@ Public Module Conversions
     End Function
 
     Public Function ToInt32(ByVal tb As TCSEdit2005) As Int32
-        Return ToInt32(CType(tb, TextBox).Text)
+        Return ToInt32(tb.Text)
     End Function
 
     Public Function ToInt32(ByVal ob As Object) As Int32
@@ -62,7 +62,7 @@ Public Module Conversions
 
 
     Public Function ToUInt32(ByVal tb As TCSEdit2005) As UInt32
-        Return ToUInt32(CType(tb, TextBox).Text)
+        Return ToUInt32(tb.Text)
     End Function
 
     ''' <summary>
@@ -89,7 +89,7 @@ Public Module Conversions
     End Function
 
     Public Function ToInt64(ByVal tb As TCSEdit2005) As Int64
-        Return ToInt64(CType(tb, TextBox).Text)
+        Return ToInt64(tb.Text)
     End Function
 
     ''' <summary>
@@ -115,7 +115,7 @@ Public Module Conversions
     End Function
 
     Public Function ToDouble(ByVal tb As TCSEdit2005) As Double
-        Return ToDouble(CType(tb, TextBox).Text)
+        Return ToDouble(tb.Text)
     End Function
 
     ''' <summary>
@@ -133,7 +133,7 @@ Public Module Conversions
     End Function
 
 	Public Function ToSingle(ByVal tb As TCSEdit2005) As Single
-		Return ToSingle(CType(tb, TextBox).Text)
+		Return ToSingle(tb.Text)
 	End Function
 
 	''' <summary>

@@ -534,8 +534,7 @@ Public Class Recordset
 
 				For i As Integer = 0 To RecordCount - 1
 
-					Dim val() As Object = Ds.Tables(0).Rows(i).ItemArray
-					For Each dato As Object In val
+					For Each dato As Object In Ds.Tables(0).Rows(i).ItemArray
 						If TypeOf dato Is String Then
 							sw.Write("""" & dato.ToString().Replace("""", """""") & """")
 						Else
