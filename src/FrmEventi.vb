@@ -1,5 +1,4 @@
 Imports SW700NETClient.TCSDB
-Imports TCSEdit
 Imports CrystalDecisions.Shared
 
 Public Class FrmEventi
@@ -197,10 +196,9 @@ Public Class FrmEventi
         aFormule(5).Nome = "Messaggio"
         aFormule(6).Nome = "StampatoIl"
         aFormule(7).Nome = "NrPag"
-        Dim j As Integer = aFormule.GetUpperBound(0)
         ' Formulas 4 to 7 take their captions from the resource string with the same name as the
         ' formula.
-        For i As Integer = 4 To j
+        For i As Integer = 4 To aFormule.GetUpperBound(0)
             aFormule(i).Valore = String.Format("'{0}'", ResMan1.GetString(aFormule(i).Nome))
         Next
         If sSelectCriteria.Length > 0 Then
