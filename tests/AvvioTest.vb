@@ -165,8 +165,6 @@ Public Class AvvioTest
         End Try
     End Sub
 
-    ' Under the test runner the kernel32 stand-in library is not beside the program: it is taken
-    ' from the program's own build.
     ' Main window started on a new database with two panels; in server mode the licence dialog is
     ' answered with the trial.
     Private Function Avvia(ByVal server As Boolean) As FrmMain

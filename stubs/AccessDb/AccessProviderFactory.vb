@@ -16,7 +16,7 @@ Public NotInheritable Class AccessProviderFactory
         Return New AccessCommand
     End Function
 
-    ' The adapter and the command builder work with the wrappers below as they are.
+    ' The adapter and the command builder work with AccessConnection and AccessCommand as they are.
     Public Overrides Function CreateDataAdapter() As DbDataAdapter
         Return New SqliteDataAdapter
     End Function
